@@ -11,7 +11,6 @@ using System.Windows.Forms;
 using System.Drawing.Printing;
 using System.Security.Permissions;
 
-using Infragistics.Win.AppStyling;
 using Infragistics.Win.UltraWinMaskedEdit;
 using Infragistics.Win.CalcEngine;
 using Infragistics.Win.Layout;
