@@ -15,8 +15,11 @@ namespace Infragistics.Shared.Serialization
 		{
 			object value = entry.Value;
 
-			if ( null == value || type.IsInstanceOfType( value ) )
-				return null == value && type.IsValueType ? defaultValue : value;
+			if ( null == value )
+				return type.IsValueType ? defaultValue : null;
+
+			if ( type.IsInstanceOfType( value ) )
+				return value;
 
 			try
 			{
