@@ -624,9 +624,9 @@ namespace Infragistics.Win.UltraWinGrid
 			this.activation = source.CellActivation;
 			this.Case = source.Case;
 
-			this.maskClipMode = (MaskMode)source.MaskClipMode;
-			this.maskDataMode = (MaskMode)source.MaskDataMode;
-			this.maskDisplayMode = (MaskMode)source.MaskDisplayMode;
+			this.maskClipMode = source.MaskClipMode;
+			this.maskDataMode = source.MaskDataMode;
+			this.maskDisplayMode = source.MaskDisplayMode;
 			this.nullable = source.Nullable;
 			
 			this.InternalSetSortIndicator( source.SortIndicator );
@@ -681,7 +681,7 @@ namespace Infragistics.Win.UltraWinGrid
 
 			try
 			{
-				System.Windows.Forms.Form frm = ((System.Windows.Forms.Control)this.band.Layout.Grid).FindForm();
+				System.Windows.Forms.Form frm = this.band.Layout.Grid.FindForm();
 
 				dropDown = this.SearchForDropDownWithName( frm.Controls, ctrlName );
 			}
